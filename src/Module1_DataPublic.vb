@@ -18,10 +18,6 @@ Module Module1_DataPublic
     ' The first line of a saved file.
     Public DatFirstName As String = "Analog1"
 
-    Sub Main()
-        Application.Run(Form1)
-    End Sub
-
     ''' <summary>
     ''' n in octal, three digits at least, e.g. 19 gives "023".
     ''' </summary>

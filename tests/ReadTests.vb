@@ -20,7 +20,6 @@ Public Class ReadTests
     Public Sub ReadFillsTheChannelsAndSettings()
         Using New TestRadio(TestRadio.Image())
             Dim Form1 = TestRadio.NewForm1()
-            Form1.TextBox1.Text = "123"
             Assert.Equal("", Form1.ReadRadio())
             Assert.Equal("446.00625", Form1.DGV.Item(1, 0).Value)
             Assert.Equal("88.5", Form1.DGV.Item(2, 0).Value)
@@ -42,8 +41,7 @@ Public Class ReadTests
     <Fact>
     Public Sub WrongPasswordReadsNothing()
         Using New TestRadio(TestRadio.Image())
-            Dim Form1 = TestRadio.NewForm1()
-            Form1.TextBox1.Text = "124"
+            Dim Form1 = TestRadio.NewForm1("124")
             Assert.Equal("The password is wrong.", Form1.ReadRadio())
             Assert.False(PassWordFlag)
             Assert.Null(Form1.DGV.Item(1, 0).Value)

@@ -49,12 +49,13 @@ Public Class TestRadio
     End Sub
 
     ''' <summary>
-    ''' The main window as the program starts it, made anew.
+    ''' The main window as the program starts it, made anew, on the radio's port with a password.
     ''' </summary>
-    Public Shared Function NewForm1() As Form1
+    Public Shared Function NewForm1(Optional ByVal Password As String = "123") As Form1
         My.MyProject.Forms.Form1 = Nothing
         NewForm1 = My.MyProject.Forms.Form1
         NewForm1.Show()
         NewForm1.COMStatus.Text = "/dev/ttyUSB0"
+        NewForm1.TextBox1.Text = Password
     End Function
 End Class

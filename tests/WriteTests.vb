@@ -6,7 +6,6 @@ Public Class WriteTests
         Dim Image = TestRadio.Image()
         Using New TestRadio(Image)
             Dim Form1 = TestRadio.NewForm1()
-            Form1.TextBox1.Text = "123"
             Assert.Equal("", Form1.ReadRadio())
             Form1.TextBox2.Text = "456"
             Assert.Equal("The write succeeded.", Form1.WriteRadio())
@@ -33,7 +32,6 @@ Public Class WriteTests
         Dim Image = TestRadio.Image()
         Using New TestRadio(Image)
             Dim Form1 = TestRadio.NewForm1()
-            Form1.TextBox1.Text = "123"
             Assert.Equal("", Form1.ReadRadio())
         End Using
         Dim FileName = IO.Path.GetTempFileName()
