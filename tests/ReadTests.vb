@@ -26,7 +26,7 @@ Public Class ReadTests
             Assert.Equal("360.50000", Form1.DGV.Item(1, 1).Value)
             Assert.Equal("D023N", Form1.DGV.Item(2, 1).Value)
             Assert.Null(Form1.DGV.Item(1, 2).Value)
-            ' Byte 11 of channel 1 is 13: bits 4, 1 and 0 are set.
+            ' Byte 11 of channel 1 is &H13: bits 4, 1 and 0 are set.
             Assert.Equal({"ON", "OFF", "OFF", "ON", "OFF", "OFF", "OFF", "ON"}, Enumerable.Range(5, 8).Select(Function(C) Form1.DGV.Item(C, 0).Value).ToArray())
             Assert.True(Form1.DGV.Item(1, 0).ReadOnly)
             ' Channel 2 lies outside the first band, so the band that holds it is chosen.
