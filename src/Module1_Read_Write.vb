@@ -31,7 +31,7 @@ Module Module1_Read_Write
             ' Bit 1 of byte 9 picks the path: when set, the frequency may step ComboBox1 to
             ' another band.
             If ((ReadData(LL + 1 + 4, 9) And 2) \ 2) <> 0 Then
-                If LL1 = "2FFFFFF" Or LL1 = "000000" Then
+                If LL1 = "2FFFFFF" Or LL1 = "2000000" Then
                     Form1.DGV.Item(1, LL).Value = Nothing
                 Else
                     Dim RXFQ As Single = CDbl("&H" & LL1) / 100000
@@ -49,7 +49,7 @@ Module Module1_Read_Write
                     Form1.DGV.Item(1, LL).Value = Format(CDbl("&H" & LL1) / 100000, "000.00000")
                 End If
             Else
-                If LL1 = "2FFFFFF" Or LL1 = "000000" Then
+                If LL1 = "2FFFFFF" Or LL1 = "2000000" Then
                     Form1.DGV.Item(1, LL).Value = Nothing
                 Else
                     ' Only channels on this path are listed in ComboBox14, by their 1-based

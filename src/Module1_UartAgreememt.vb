@@ -195,7 +195,7 @@ Module Module1_UartAgreememt
                 SenTime = SenTime + 1
                 DadaSize = Form1.SerialPort1.BytesToRead '读取缓冲区中的字节长度，并将长度赋给变量DadaSize
                 Sleep(20)
-            Loop Until SenTime > 100 Or DadaSize >= 8
+            Loop Until SenTime > 100 Or DadaSize >= 9
 
             If SenTime > 100 Then
                 If KK > 0 Then
@@ -322,15 +322,11 @@ Module Module1_UartAgreememt
                 StryU = Replace(StryU & MCodeREAD(RRW(I)), " ", "")
             Next I
 
-            If Form1.TextBox1.Text = "192837" Then
+            ' Only the first three characters of the reply and of TextBox1 are compared.
+            If Mid(StryU, 1, 3) = Mid(Form1.TextBox1.Text, 1, 3) Then
                 PassWordFlag = True
             Else
-                ' Only the first three characters of the reply and of TextBox1 are compared.
-                If Mid(StryU, 1, 3) = Mid(Form1.TextBox1.Text, 1, 3) Then
-                    PassWordFlag = True
-                Else
-                    PassWordFlag = False
-                End If
+                PassWordFlag = False
             End If
         End If
 
@@ -367,7 +363,7 @@ Module Module1_UartAgreememt
             '=====读取数据1
             LX = LX + 1
             Sleep(10)
-        Loop Until LX > TIMEREAD Or Form1.SerialPort1.BytesToRead >= 1
+        Loop Until LX > TIMEREAD Or Form1.SerialPort1.BytesToRead >= 2
         If LX > TIMEREAD Then
             Exit Function
         End If
@@ -426,9 +422,8 @@ Module Module1_UartAgreememt
 #Region "WRITEDATA---->>Sendstart--->"
     '写数据
     Function WriteData(ByVal A As Integer, ByVal B As Integer) As Boolean
-        ' A runtime error in any statement below moves on to the next statement instead of
-        ' raising, so a failed port call or index error does not end the write.
-        On Error Resume Next
+        ' A runtime error in any statement below, such as a failed port call, ends the write with False.
+        On Error GoTo 9000
         WRITEMIMA()
         Dim i, J As Integer
         Dim SenTime As Long
@@ -453,7 +448,7 @@ Module Module1_UartAgreememt
         Do
             SenTime = SenTime + 1
             Sleep(10)
-        Loop Until SenTime > 500 Or Form1.SerialPort1.BytesToRead >= 1
+        Loop Until SenTime > 500 Or Form1.SerialPort1.BytesToRead >= 2
         ' Waits up to 500 polls of 10 ms, about 5 s, for the first reply.
         If SenTime > 500 Then
             WriteData = False
@@ -468,7 +463,8 @@ Module Module1_UartAgreememt
             Exit Function
         End If
         Sleep(20)
-1000:   For i = A To B
+1000:   Form2.ProgressBar1.Value = 0
+        For i = A To B
 
             ' Each write frame is 87 followed by bytes 1 to 11 of ReadData row i, 12 bytes in all.
             SendData(0) = 87
@@ -572,12 +568,15 @@ Module Module1_UartAgreememt
                                 Next
                                 GoTo 7101
                             End If
+                            ' A read-back shorter than 16 bytes leaves the block unverified.
+                            WriteData = False
+                            Exit Function
                         Next
                     Case Else
                         GoTo 1000
                 End Select
             End If
-7101:       If NM >= 2 Then
+7101:       If NM > 3 Then
                 WriteData = False
                 Exit Function
             End If
@@ -593,7 +592,7 @@ Module Module1_UartAgreememt
         Form1.SerialPort1.Read(RRW, 0, Form1.SerialPort1.BytesToRead)
         N = Array_string(RRW, 0, Form1.SerialPort1.BytesToRead)
         WriteData = True
-
+9000:
     End Function
 
     ''' <summary>
