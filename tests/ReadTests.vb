@@ -39,6 +39,17 @@ Public Class ReadTests
     End Sub
 
     <Fact>
+    Public Sub ReadAndWriteWaitForASlowRadio()
+        ' The radio answers 40 ms after the cable's echo, which comes first alone.
+        Using New TestRadio(TestRadio.Image(), Delay:=40)
+            Dim Form1 = TestRadio.NewForm1()
+            Assert.Equal("", Form1.ReadRadio())
+            Assert.Equal("446.00625", Form1.DGV.Item(1, 0).Value)
+            Assert.Equal("The write succeeded.", Form1.WriteRadio())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WrongPasswordReadsNothing()
         Using New TestRadio(TestRadio.Image())
             Dim Form1 = TestRadio.NewForm1("124")

@@ -3,18 +3,18 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' Runs the radio's stand-in (stubs/Radio) on /dev/ttyUSB0, as stubs/start.sh does, with a memory
-' image that the test makes.
+' image that the test makes, and the delay of its answers and the command that it leaves unanswered.
 Public Class TestRadio
     Implements IDisposable
 
     Public Shared ReadOnly ImageFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "analog1-test.img")
     Private ReadOnly Socat As Process
 
-    Public Sub New(ByVal Memory() As Byte)
+    Public Sub New(ByVal Memory() As Byte, Optional ByVal Delay As Integer = 0, Optional ByVal Silent As Integer = -1)
         IO.File.WriteAllBytes(ImageFile, Memory)
         IO.File.Delete("/dev/ttyUSB0")
         Dim Radio As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Radio.exe")
-        Socat = Process.Start("socat", "pty,raw,echo=0,link=/dev/ttyUSB0 EXEC:""mono " & Radio & " " & ImageFile & """")
+        Socat = Process.Start("socat", "pty,raw,echo=0,link=/dev/ttyUSB0 EXEC:""mono " & Radio & " " & ImageFile & " " & Delay & " " & Silent & """")
         Do Until IO.File.Exists("/dev/ttyUSB0")
             Threading.Thread.Sleep(50)
         Loop

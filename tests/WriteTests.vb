@@ -28,6 +28,18 @@ Public Class WriteTests
     End Sub
 
     <Fact>
+    Public Sub WriteSendsAnUnheardFrameAgainAndFailsABlockNotReadBack()
+        Using New TestRadio(TestRadio.Image(), Silent:=&H57)
+            Dim Form1 = TestRadio.NewForm1()
+            Assert.Equal("", Form1.ReadRadio())
+            Assert.Equal("The write succeeded.", Form1.WriteRadio())
+        End Using
+        Using New TestRadio(TestRadio.Image(), Silent:=&H52)
+            Assert.Equal("The write failed.", TestRadio.NewForm1().WriteRadio())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SaveWritesTheBlocksRead()
         Dim Image = TestRadio.Image()
         Using New TestRadio(Image)

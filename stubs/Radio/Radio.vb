@@ -2,7 +2,9 @@
 ' line on standard input and answers on standard output; socat joins it to a pseudo-terminal. The
 ' cable echoes every byte it is sent, and the radio's answer follows the echo. Its 1024 bytes of
 ' memory are loaded from the file named as the argument (all 255 when it is missing) and saved back
-' to it after each write. One write of the program arrives as one command.
+' to it after each write. One write of the program arrives as one command. Two more arguments
+' serve tests: the milliseconds that the radio takes to answer after the echo, and a command byte
+' (&H57 a write, &H52 a read) whose first command it leaves unanswered, as if it had not heard it.
 Module Radio
     Sub Main(ByVal Args() As String)
         Dim Memory(0 To 1023) As Byte
@@ -13,14 +15,21 @@ Module Radio
                 Memory(I) = 255
             Next
         End If
+        Dim Delay As Integer = If(Args.Length > 1, CInt(Args(1)), 0)
+        Dim Silent As Integer = If(Args.Length > 2, CInt(Args(2)), -1)
         Dim Line As IO.Stream = Console.OpenStandardInput()
         Dim Answer As IO.Stream = Console.OpenStandardOutput()
         Dim Command(0 To 63) As Byte
         Dim N As Integer = Line.Read(Command, 0, 64)
         Do While N > 0
-            Dim Reply As New List(Of Byte)(Command.Take(N))
+            Answer.Write(Command, 0, N)
+            Answer.Flush()
+            Threading.Thread.Sleep(Delay)
+            Dim Reply As New List(Of Byte)
             Dim Address As Integer = Command(1) * 256 + Command(2)
-            Select Case Command(0)
+            Select Case CInt(Command(0))
+                Case Silent
+                    Silent = -1
                 Case 2
                     ' 02 alone asks for the radio's name; 02 and seven more bytes are the handshake.
                     If N = 1 Then
