@@ -5,7 +5,7 @@ Module Module1_UartAgreememt
     Public PortButton As RadioButton
     Public ReceivedType As Integer
 
-#Region "4.2COMMUART_Init===UART初始化"
+#Region "COMMUART_Init===UART初始化"
     Public Sub UART_Init()
         With Form1.SerialPort1
             .BaudRate = 9600
@@ -21,7 +21,7 @@ Module Module1_UartAgreememt
 
 #End Region
 
-#Region "[GePortname()]-枚举所有串口名称"
+#Region "[Get_PortName()]-枚举所有串口名称"
     Public Sub Get_PortName()
         Dim ports() As String
 
@@ -70,7 +70,7 @@ Module Module1_UartAgreememt
     End Sub
 #End Region
 
-#Region "4.2.4COMMUART_CommandLoad"
+#Region "COMMUART_CommandLoad"
     '装载命令字符 
     Public Sub CommandLoad()
         ' TIMEREAD is the poll count used by SendStart and ReadFQData, so this sub must run before
@@ -225,7 +225,7 @@ Module Module1_UartAgreememt
         Next
     End Function
 #End Region
-#Region "4.2.5COMMUART_SendStart"
+#Region "COMMUART_SendStart"
     '发送串口通讯前的准备(开始字,密码发送)
     Public Function SendStart() As Boolean
         Dim I As Integer
