@@ -1,4 +1,4 @@
-Module Module1_UartAgreememt
+Module Module1_UartProtocol
 
     Public TIMEREAD As Long
     Public MSCOMMFlag As Boolean
