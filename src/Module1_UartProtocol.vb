@@ -165,7 +165,7 @@ Module Module1_UartProtocol
     Public Function Connect() As Boolean
         Dim I As Integer
         Dim SenTime As Long
-        Dim DadaSize As Long
+        Dim DataSize As Long
         Dim SEBUF(0 To 7) As Byte
         Dim KK As Integer
 
@@ -193,9 +193,9 @@ Module Module1_UartProtocol
             SenTime = 0
             Do
                 SenTime = SenTime + 1
-                DadaSize = Form1.SerialPort1.BytesToRead '读取缓冲区中的字节长度，并将长度赋给变量DadaSize
+                DataSize = Form1.SerialPort1.BytesToRead '读取缓冲区中的字节长度，并将长度赋给变量DataSize
                 Sleep(20)
-            Loop Until SenTime > 100 Or DadaSize >= 9
+            Loop Until SenTime > 100 Or DataSize >= 9
 
             If SenTime > 100 Then
                 If KK > 0 Then
@@ -432,7 +432,7 @@ Module Module1_UartProtocol
         Dim S As String
         Dim CodeByte1(0 To 3) As Byte
         Dim CodeByteC(0 To 0) As Byte
-        Dim DadaSize As Long
+        Dim DataSize As Long
         Dim CodeCLS As Integer
         Dim NM As Byte
         Dim d As Integer
@@ -495,9 +495,9 @@ Module Module1_UartProtocol
                 SenTime = SenTime + 1
                 Sleep(10)
 
-                DadaSize = Form1.SerialPort1.BytesToRead
+                DataSize = Form1.SerialPort1.BytesToRead
 
-            Loop Until SenTime > 50 Or DadaSize >= 13
+            Loop Until SenTime > 50 Or DataSize >= 13
 
 
             ' If no 13-byte reply arrives, the same frame is resent, and after the third send the

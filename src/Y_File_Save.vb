@@ -2,7 +2,7 @@ Imports System.IO
 Module Y_File_Save
     Sub File_Save(ByVal FileName As String)
         ' Rows 5 to 130 are formatted, but only rows 5 to 32 are written.
-        SaveDatachang(5, 130)
+        SaveDataChange(5, 130)
         ' Any existing file with this name is overwritten.
         Dim Stream As New StreamWriter(FileName)
         Stream.WriteLine(DatFirstName)
@@ -14,7 +14,7 @@ Module Y_File_Save
         Stream.Close()
     End Sub
 
-    Sub SaveDatachang(ByVal A As Integer, ByVal B As Integer)
+    Sub SaveDataChange(ByVal A As Integer, ByVal B As Integer)
         Dim Strs As String
         For i = A To B
             Strs = ""
