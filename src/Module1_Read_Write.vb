@@ -17,7 +17,6 @@ Module Module1_Read_Write
         Dim LL As Integer
         Dim LL1 As String
         Dim LL2 As String
-        Dim LL3 As String
         Form1.ComboBox14.Items.Clear()
         Form1.ComboBox14.Items.Add("OFF")
         ReadBeginL = True

@@ -79,34 +79,19 @@ Module Module1_UartProtocol
         Dim A(0 To 6) As String
         Dim i As Integer
 
-        Dim stringX1 As String
-        Dim stringX2 As String
-        Dim StringX3 As String
-        Dim StringX4 As String
-        Dim StringX5 As String
-        Dim StringX6 As String
-        Dim StringX7 As String
-
         Dim Mi As String
 
         ' Each of the seven characters is sent as its ASCII code in hex after a leading 02, so row
         ' 1 holds the eight bytes that Connect sends.
         Mi = "D22GRA5"
         For i = 0 To 6
-            A(i) = Mid(Mi, (i + 1), 1)
+            A(i) = Hex(Asc(Mid(Mi, (i + 1), 1)))
         Next
-        stringX1 = Hex(Asc(A(0)))
-        stringX2 = Hex(Asc(A(1)))
-        StringX3 = Hex(Asc(A(2)))
-        StringX4 = Hex(Asc(A(3)))
-        StringX5 = Hex(Asc(A(4)))
-        StringX6 = Hex(Asc(A(5)))
-        StringX7 = Hex(Asc(A(6)))
 
         Dim m As String
         Dim p As Integer
         Dim CC As String
-        m = Trim("02" & Space(1) & stringX1 & Space(1) & stringX2 & Space(1) & StringX3 & Space(1) & StringX4 & Space(1) & StringX5 & Space(1) & StringX6 & Space(1) & StringX7)
+        m = Trim("02" & Space(1) & A(0) & Space(1) & A(1) & Space(1) & A(2) & Space(1) & A(3) & Space(1) & A(4) & Space(1) & A(5) & Space(1) & A(6))
         StrData(1, m)
         StrData(2, "02")
         StrData(3, "06")
@@ -208,7 +193,6 @@ Module Module1_UartProtocol
                 ReDim RRW(0 To Form1.SerialPort1.BytesToRead - 1)
                 Form1.SerialPort1.Read(RRW, 0, Form1.SerialPort1.BytesToRead) '将字节导入到RRW字节数组
 
-                I = UBound(RRW) '计算返回字节数组的长度
                 If RRW(8) = 102 Then
                     Connect = True
                     Exit Function
@@ -232,19 +216,14 @@ Module Module1_UartProtocol
 
         Dim SenTime As Long
         Dim StryU As String
-        Dim SEBUF(0 To 6) As Byte
         Dim DN(0 To 0) As Byte
         Dim DA(0 To 0) As Byte
         Dim DB(0 To 0) As Byte
-        Dim DC(0 To 3) As Byte
         MiMa = True
         SendStart = True
 
         StryU = ""
 
-        For I = 0 To 6
-            SEBUF(I) = WriteBuf(1, I)
-        Next I
         DN(0) = WriteBuf(2, 0) '取开始字以后的数
         DA(0) = WriteBuf(3, 0)
         DB(0) = WriteBuf(4, 0)
@@ -286,7 +265,6 @@ Module Module1_UartProtocol
             '接受信息
             ReDim RRW(0 To Form1.SerialPort1.BytesToRead - 1)
             Form1.SerialPort1.Read(RRW, 0, Form1.SerialPort1.BytesToRead) '将字节导入到RRW字节数组
-            I = UBound(RRW) '计算返回字节数组的长度
             If RRW(1) = 102 Then
                 SendStart = True
             Else
@@ -376,9 +354,6 @@ Module Module1_UartProtocol
             Exit Function
         End If
         For I = A To B
-            Dim CodeDel As Short '记录重发次数
-            CodeDel = 2
-
             For J = 0 To 3
                 G(J) = WriteBuf(I, J) '装入各个数据
             Next J
@@ -429,7 +404,6 @@ Module Module1_UartProtocol
         Dim SenTime As Long
         Dim SendData(0 To 11) As Byte
         Dim N As String
-        Dim S As String
         Dim CodeByte1(0 To 3) As Byte
         Dim CodeByteC(0 To 0) As Byte
         Dim DataSize As Long
@@ -471,7 +445,6 @@ Module Module1_UartProtocol
             For J = 1 To 11 ' 获取数据
                 SendData(J) = ReadData(i, J)
             Next J
-            S = ""
             N = Array_string(SendData, 0, 12)
             ' The read-back command uses the same three address bytes after a leading 82.
             For J = 1 To 3
