@@ -1,5 +1,5 @@
 Module Module1_Read_Write
-    Public MIMACLEAR As Boolean = False
+    Public PasswordCleared As Boolean = False
     Public ReadBeginL As Boolean = False
     ''' <summary>
     ''' Pads values below 16 to two digits so joined bytes stay aligned, e.g. 5 gives "05" and 171
@@ -38,8 +38,8 @@ Module Module1_Read_Write
                     Else
                         ' Stops at the first band index whose RXFQMin..RXFQMax range holds the
                         ' frequency; if none does, the last index stays selected.
-                        For LL4 = 0 To Com1Max - 1
-                            Form1.ComboBox1.SelectedIndex = LL4
+                        For Band = 0 To Com1Max - 1
+                            Form1.ComboBox1.SelectedIndex = Band
                             If RXFQMin < (CDbl("&H" & LL1) / 100000) And (CDbl("&H" & LL1) / 100000) < RXFQMax Then
                                 Exit For
                             End If
@@ -181,7 +181,7 @@ Module Module1_Read_Write
     ''' The password is in ReadData(32, 9..16), one encoded byte per character, with unused bytes
     ''' set to 255.
     ''' </summary>
-    Sub WRITEMIMA()
+    Sub WritePassword()
         Dim KK As Integer
         If Form1.TextBox2.Text = "" Then '判定重置密码
             For KK = 1 To Len(Form1.TextBox1.Text)
@@ -191,14 +191,14 @@ Module Module1_Read_Write
                 ReadData(32, 8 + KK) = 255
             Next
         Else
-            ' Equal entries clear all eight bytes and set MIMACLEAR.
+            ' Equal entries clear all eight bytes and set PasswordCleared.
             If Form1.TextBox1.Text = Form1.TextBox2.Text Then
                 For KK = 1 To 8
                     ReadData(32, 8 + KK) = 255
                 Next
-                MIMACLEAR = True
+                PasswordCleared = True
             Else
-                MIMACLEAR = False
+                PasswordCleared = False
                 For KK = 1 To Len(Form1.TextBox2.Text)
                     ReadData(32, 8 + KK) = MCodeWRITE(Mid(Form1.TextBox2.Text, KK, 1))
                 Next

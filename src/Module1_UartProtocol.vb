@@ -399,7 +399,7 @@ Module Module1_UartProtocol
     Function WriteData(ByVal A As Integer, ByVal B As Integer) As Boolean
         ' A runtime error in any statement below, such as a failed port call, ends the write with False.
         On Error GoTo 9000
-        WRITEMIMA()
+        WritePassword()
         Dim i, J As Integer
         Dim SenTime As Long
         Dim SendData(0 To 11) As Byte
@@ -408,8 +408,8 @@ Module Module1_UartProtocol
         Dim CodeByteC(0 To 0) As Byte
         Dim DataSize As Long
         Dim CodeCLS As Integer
-        Dim NM As Byte
-        Dim d As Integer
+        Dim Sends As Byte
+        Dim Replies As Integer
 
 
         CodeByteC(0) = 6
@@ -451,9 +451,9 @@ Module Module1_UartProtocol
                 CodeByte1(J) = ReadData(i, J) ' 获取地址
             Next J
 
-            NM = 0 ' 重复发送次数
+            Sends = 0 ' 重复发送次数
 
-5001:       NM = NM + 1
+5001:       Sends = Sends + 1
 
 
 
@@ -476,7 +476,7 @@ Module Module1_UartProtocol
             ' If no 13-byte reply arrives, the same frame is resent, and after the third send the
             ' function returns False.
             If SenTime > 50 Then
-                If NM > 2 Then
+                If Sends > 2 Then
                     WriteData = False
                     Exit Function
                 Else
@@ -489,12 +489,12 @@ Module Module1_UartProtocol
 5004:       ReDim RRW(0 To Form1.SerialPort1.BytesToRead - 1)
             Form1.SerialPort1.Read(RRW, 0, Form1.SerialPort1.BytesToRead) '将字节导入到RRW字节数组
 
-            d = d + 1
+            Replies = Replies + 1
 
 
-            ' d counts replies over the whole call and is never reset, so the acknowledgement and
+            ' Replies counts replies over the whole call and is never reset, so the acknowledgement and
             ' read-back checks run only for the first 22 replies.
-            If d < 23 Then ' 响应接收
+            If Replies < 23 Then ' 响应接收
 
                 ' Byte 12 of the write reply must be 102, and any other value restarts the loop
                 ' from block A.
@@ -549,7 +549,7 @@ Module Module1_UartProtocol
                         GoTo 1000
                 End Select
             End If
-7101:       If NM > 3 Then
+7101:       If Sends > 3 Then
                 WriteData = False
                 Exit Function
             End If
